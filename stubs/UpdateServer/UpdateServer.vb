@@ -18,7 +18,7 @@ Module UpdateServer
             Dim context As HttpListenerContext = listener.GetContext()
             Dim name As String = Path.GetFileName(Uri.UnescapeDataString(context.Request.Url.AbsolutePath))
             Dim filePath As String = Path.Combine(folder, name)
-            If name <> "" AndAlso File.Exists(filePath) Then
+            If File.Exists(filePath) Then
                 Dim data As Byte() = File.ReadAllBytes(filePath)
                 context.Response.ContentLength64 = data.Length
                 context.Response.OutputStream.Write(data, 0, data.Length)
