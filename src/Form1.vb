@@ -303,7 +303,8 @@ Public Class Form1
             Dim arguments() As String = System.Environment.GetCommandLineArgs()
             Dim args As String = String.Empty
             For i As Integer = 1 To arguments.Length - 1
-                args += arguments(i) + " "
+                'quoted, so that an argument with spaces or quotes reaches Quescall whole
+                args += """" + System.Text.RegularExpressions.Regex.Replace(System.Text.RegularExpressions.Regex.Replace(arguments(i), "(\\*)""", "$1$1\"""), "(\\+)$", "$1$1") + """ "
             Next
 
 
@@ -355,7 +356,8 @@ Public Class Form1
             Dim arguments() As String = System.Environment.GetCommandLineArgs()
             Dim args As String = String.Empty
             For i As Integer = 1 To arguments.Length - 1
-                args += arguments(i) + " "
+                'quoted, so that an argument with spaces or quotes reaches Quescall whole
+                args += """" + System.Text.RegularExpressions.Regex.Replace(System.Text.RegularExpressions.Regex.Replace(arguments(i), "(\\*)""", "$1$1\"""), "(\\+)$", "$1$1") + """ "
             Next
 
             System.Diagnostics.Process.Start(qcPath, args)

@@ -42,7 +42,7 @@ Public Class StarterRunTests
     End Sub
 
     Private Sub StartStarter(ParamArray args As String())
-        Dim info As New ProcessStartInfo("mono", """" + Path.Combine(bin, "QuescallStarter.exe") + """ " + String.Join(" ", args)) With {.UseShellExecute = False, .WorkingDirectory = work}
+        Dim info As New ProcessStartInfo("mono", """" + Path.Combine(bin, "QuescallStarter.exe") + """ " + String.Join(" ", args.Select(Function(arg) """" + arg + """"))) With {.UseShellExecute = False, .WorkingDirectory = work}
         info.EnvironmentVariables("HOME") = Path.Combine(work, "home")
         info.EnvironmentVariables("TMPDIR") = Path.Combine(work, "tmp")
         info.EnvironmentVariables("LC_ALL") = "C"
@@ -94,10 +94,10 @@ Public Class StarterRunTests
     <Fact>
     Public Sub UpToDateStartsQuescallWithTheArgumentsAndCloses()
         InstallServedFiles()
-        StartStarter("alpha", "beta")
+        StartStarter("alpha", "my file.txt")
         ' the Update button never shows: the starter goes on by itself
         AssertStarterEnds()
-        Assert.Equal({"alpha", "beta"}, ArgumentsQuescallGot())
+        Assert.Equal({"alpha", "my file.txt"}, ArgumentsQuescallGot())
     End Sub
 
     <Fact>
@@ -121,12 +121,12 @@ Public Class StarterRunTests
 
     <Fact>
     Public Sub FreshInstallDownloadsTheFilesMakesBothShortcutsAndStartsQuescall()
-        StartStarter("alpha", "beta")
+        StartStarter("alpha", "my file.txt")
         Press("Add Application shortcut to start menu")
         Press("Install")
         AssertStarterEnds()
 
-        Assert.Equal({"alpha", "beta"}, ArgumentsQuescallGot())
+        Assert.Equal({"alpha", "my file.txt"}, ArgumentsQuescallGot())
         For Each entry In XDocument.Load(servedList)...<DependencyInfo>
             Assert.Equal(File.ReadAllBytes(Path.Combine(served, entry.<AliasName>.Value)), File.ReadAllBytes(Path.Combine(quescallFolder, entry.<FileName>.Value)))
         Next
