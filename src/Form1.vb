@@ -60,6 +60,11 @@ Public Class Form1
 
     Private Sub OnDownloadDependenciesFileCompleted(sender As Object, e As ComponentModel.AsyncCompletedEventArgs)
 
+        If e.Error IsNot Nothing Then
+            MsgBox(If(spras = "de", "Fehler beim Laden von Quescall: ! ", "Error when loading Quescall: ! ") + e.Error.Message)
+            End
+        End If
+
         'read the dependencies needed for the current version 
         Me.serverFilesStatus = ReadDependenciesFromFile(Me.tempDependenciesPath)
 
