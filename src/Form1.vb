@@ -107,9 +107,12 @@ Public Class Form1
             readerSettings.XmlResolver = Nothing
             Dim myReader As XmlReader = XmlReader.Create(myFileStream, readerSettings)
 
-            deps = DirectCast(mySerializer.Deserialize(myReader), List(Of DependencyInfo))
-            myReader.Close()
-            myFileStream.Close()
+            Try
+                deps = DirectCast(mySerializer.Deserialize(myReader), List(Of DependencyInfo))
+            Finally
+                myReader.Close()
+                myFileStream.Close()
+            End Try
 
             If (Not deps Is Nothing) And deps.Count > 0 Then
                 list.AddRange(deps)
