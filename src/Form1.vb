@@ -311,8 +311,7 @@ Public Class Form1
             Dim arguments() As String = System.Environment.GetCommandLineArgs()
             Dim args As String = String.Empty
             For i As Integer = 1 To arguments.Length - 1
-                'quoted, so that an argument with spaces or quotes reaches Quescall whole
-                args += """" + System.Text.RegularExpressions.Regex.Replace(System.Text.RegularExpressions.Regex.Replace(arguments(i), "(\\*)""", "$1$1\"""), "(\\+)$", "$1$1") + """ "
+                args += QuoteArgument(arguments(i)) + " "
             Next
 
 
@@ -364,8 +363,7 @@ Public Class Form1
             Dim arguments() As String = System.Environment.GetCommandLineArgs()
             Dim args As String = String.Empty
             For i As Integer = 1 To arguments.Length - 1
-                'quoted, so that an argument with spaces or quotes reaches Quescall whole
-                args += """" + System.Text.RegularExpressions.Regex.Replace(System.Text.RegularExpressions.Regex.Replace(arguments(i), "(\\*)""", "$1$1\"""), "(\\+)$", "$1$1") + """ "
+                args += QuoteArgument(arguments(i)) + " "
             Next
 
             System.Diagnostics.Process.Start(qcPath, args)
@@ -373,6 +371,18 @@ Public Class Form1
 
         End If
     End Sub
+
+    ''' <summary>
+    ''' Quote an argument for Quescall's command line, so that one with spaces or quotes reaches it whole:
+    ''' quotes are escaped, and backslashes before a quote or the closing quote are doubled
+    ''' </summary>
+    ''' <param name="argument"></param>
+    ''' <returns></returns>
+    ''' <remarks></remarks>
+    Private Function QuoteArgument(argument As String) As String
+        Dim escaped As String = System.Text.RegularExpressions.Regex.Replace(argument, "(\\*)""", "$1$1\""")
+        Return """" + System.Text.RegularExpressions.Regex.Replace(escaped, "(\\+)$", "$1$1") + """"
+    End Function
 
 
     ''' <summary>
