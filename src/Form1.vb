@@ -9,7 +9,7 @@ Public Class Form1
     Dim currentFilesStatus As List(Of DependencyInfo)
     Dim serverFilesStatus As List(Of DependencyInfo)
 
-    Dim currnetDirectory As String
+    Dim currentDirectory As String
     Dim currentDependenciesPath As String
     Dim tempDependenciesPath As String = Path.Combine(Path.GetTempPath(), "qcDependencies.xml")
 
@@ -28,11 +28,11 @@ Public Class Form1
     ''' <param name="e"></param>
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         'just to be sure 
-        currnetDirectory = Path.Combine(Path.GetDirectoryName(System.Environment.GetFolderPath(Environment.SpecialFolder.Personal)), "Quescall")
+        currentDirectory = Path.Combine(Path.GetDirectoryName(System.Environment.GetFolderPath(Environment.SpecialFolder.Personal)), "Quescall")
         'create the directory if it does not exist
         'that means, the software has not been installed on this computer
-        If Not System.IO.Directory.Exists(currnetDirectory) Then
-            System.IO.Directory.CreateDirectory(currnetDirectory)
+        If Not System.IO.Directory.Exists(currentDirectory) Then
+            System.IO.Directory.CreateDirectory(currentDirectory)
             Button1.Text = "Install"
         End If
 
@@ -41,7 +41,7 @@ Public Class Form1
 
         'because Quescall can be started without admin rights, we cannot work in the Programs path
         'the application is stored in the Documents folder
-        lblPath.Text = currnetDirectory
+        lblPath.Text = currentDirectory
 
         'Set language of version check and ion checkboxes
         If spras = "de" Then
@@ -54,7 +54,7 @@ Public Class Form1
             Me.chkStartMenu.Text = "Add Application shortcut to start menu"
         End If
 
-        Me.currentDependenciesPath = Path.Combine(currnetDirectory, "qcDependencies.xml")
+        Me.currentDependenciesPath = Path.Combine(currentDirectory, "qcDependencies.xml")
         Me.Timer1.Start()
     End Sub
 
@@ -236,7 +236,7 @@ Public Class Form1
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function GetTargetPath(fileName As String) As String
-        Dim basePath As String = Path.GetFullPath(Me.currnetDirectory)
+        Dim basePath As String = Path.GetFullPath(Me.currentDirectory)
         If Not basePath.EndsWith(Path.DirectorySeparatorChar.ToString()) Then
             basePath += Path.DirectorySeparatorChar
         End If
@@ -315,7 +315,7 @@ Public Class Form1
             Next
 
 
-            Dim qcPath = Path.Combine(Me.currnetDirectory, "quescall.exe")
+            Dim qcPath = Path.Combine(Me.currentDirectory, "quescall.exe")
 
             If Me.chkDesktop.Checked Then
                 appShortcutToDesktop(qcPath)
@@ -355,7 +355,7 @@ Public Class Form1
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub RunApp()
-        Dim qcPath = Path.Combine(Me.currnetDirectory, "quescall.exe")
+        Dim qcPath = Path.Combine(Me.currentDirectory, "quescall.exe")
 
         If File.Exists(qcPath) Then
 
