@@ -142,17 +142,17 @@ Public Class Form1
 
     End Sub
 
-    Private Sub UpdateVersio(currentFilesStatus As List(Of DependencyInfo), s As DependencyInfo)
+    Private Sub UpdateVersion(currentFilesStatus As List(Of DependencyInfo), dependency As DependencyInfo)
 
         Dim copy As New List(Of DependencyInfo)(currentFilesStatus)
 
         For Each item In copy
-            If item.FileName = s.FileName Then
+            If item.FileName = dependency.FileName Then
                 currentFilesStatus.Remove(item)
             End If
         Next
 
-        currentFilesStatus.Add(s)
+        currentFilesStatus.Add(dependency)
     End Sub
 
     ''' <summary>
@@ -295,7 +295,7 @@ Public Class Form1
                 Me.Label2.Refresh()
                 If Not Me.currentFilesStatus.Contains(f) Then
                     Me.myWebClient.DownloadFile(New Uri(Me.rootPath + f.AliasName), GetTargetPath(f.FileName))
-                    UpdateVersio(Me.currentFilesStatus, f)
+                    UpdateVersion(Me.currentFilesStatus, f)
 
                 End If
 
