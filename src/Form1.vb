@@ -92,15 +92,15 @@ Public Class Form1
 
     End Sub
 
-    Private Function ReadDependenciesFromFile(currentAppPath As String) As List(Of DependencyInfo)
+    Private Function ReadDependenciesFromFile(dependenciesPath As String) As List(Of DependencyInfo)
 
         Dim list As New List(Of DependencyInfo)
 
         'if qcDepedencies.xml exist on Personal folder
         'create a dependencyInfo list and populate with the contents of the xml file
-        If File.Exists(currentAppPath) Then
+        If File.Exists(dependenciesPath) Then
             Dim deps As New List(Of DependencyInfo)
-            Dim myFileStream As New StreamReader(currentAppPath)
+            Dim myFileStream As New StreamReader(dependenciesPath)
             Dim mySerializer As XmlSerializer = New XmlSerializer(list.GetType())
             Dim readerSettings As New XmlReaderSettings()
             readerSettings.DtdProcessing = DtdProcessing.Prohibit
@@ -125,14 +125,14 @@ Public Class Form1
     ''' <summary>
     ''' Update the current qcQuescallstarter xml file
     ''' </summary>
-    ''' <param name="currentAppPath"></param>
+    ''' <param name="dependenciesPath"></param>
     ''' <param name="list"></param>
     ''' <remarks></remarks>
-    Private Sub WriteDependenciesFromFile(currentAppPath As String, list As List(Of DependencyInfo))
+    Private Sub WriteDependenciesToFile(dependenciesPath As String, list As List(Of DependencyInfo))
 
         If list IsNot Nothing Then
 
-            Dim myWriter As New StreamWriter(currentAppPath)
+            Dim myWriter As New StreamWriter(dependenciesPath)
             Dim mySerializer As New XmlSerializer(list.GetType())
 
             mySerializer.Serialize(myWriter, list)
@@ -303,7 +303,7 @@ Public Class Form1
 
             Next
 
-            WriteDependenciesFromFile(Me.currentDependenciesPath, currentFilesStatus)
+            WriteDependenciesToFile(Me.currentDependenciesPath, currentFilesStatus)
 
             Me.ProgressBar1.Value = 100
 
