@@ -208,8 +208,8 @@ Public Class Form1
     ''' <param name="app"></param>
     ''' <remarks></remarks>
     Private Sub appShortcutToStartMenu(app As String)
-        Dim menut As String = System.Environment.GetFolderPath(Environment.SpecialFolder.StartMenu)
-        Dim shortcutPath As String = Path.Combine(menut, "Quescall.lnk")
+        Dim startMenu As String = System.Environment.GetFolderPath(Environment.SpecialFolder.StartMenu)
+        Dim shortcutPath As String = Path.Combine(startMenu, "Quescall.lnk")
 
         createShortcut(app, shortcutPath)
 
