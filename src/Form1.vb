@@ -394,14 +394,14 @@ Public Class Form1
     Private Function ProcessAlreadyRunning(pName As String) As Boolean
 
 
-        Dim pid() As Process = System.Diagnostics.Process.GetProcessesByName(pName)
+        Dim processes() As Process = System.Diagnostics.Process.GetProcessesByName(pName)
 
-        If Not pid Is Nothing AndAlso pid.Length > 0 Then
+        If Not processes Is Nothing AndAlso processes.Length > 0 Then
             If spras = "de" Then
 
-                MessageBox.Show("Quescall wird noch ausgeführt, siehe Session:" + CStr(pid(0).SessionId) + "/" + CStr(pid(0).Id) + "  Bitte schliessen Sie Quescall und probieren Sie es noch einmal.", "Quescall starter", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageBox.Show("Quescall wird noch ausgeführt, siehe Session:" + CStr(processes(0).SessionId) + "/" + CStr(processes(0).Id) + "  Bitte schliessen Sie Quescall und probieren Sie es noch einmal.", "Quescall starter", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Else
-                MessageBox.Show("Quescall is already running, Session:" + CStr(pid(0).SessionId) + "/" + CStr(pid(0).Id) + "  Please exit Quescall and retry.", "Quescall starter", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageBox.Show("Quescall is already running, Session:" + CStr(processes(0).SessionId) + "/" + CStr(processes(0).Id) + "  Please exit Quescall and retry.", "Quescall starter", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
             End If
             Return True
