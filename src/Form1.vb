@@ -99,7 +99,7 @@ Public Class Form1
         'if qcDepedencies.xml exist on Personal folder
         'create a dependencyInfo list and populate with the contents of the xml file
         If File.Exists(dependenciesPath) Then
-            Dim deps As New List(Of DependencyInfo)
+            Dim deps As List(Of DependencyInfo)
             Dim myFileStream As New StreamReader(dependenciesPath)
             Dim mySerializer As XmlSerializer = New XmlSerializer(list.GetType())
             Dim readerSettings As New XmlReaderSettings()
